@@ -10,7 +10,7 @@ Partial Public Class _default
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents theform As Global.System.Web.UI.HtmlControls.HtmlGenericControl
+    Protected theform As Global.System.Web.UI.HtmlControls.HtmlGenericControl
 
     '''<summary>
     '''theresult control.

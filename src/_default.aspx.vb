@@ -48,7 +48,7 @@ Public Class _default
         ' from where
         Dim f As String = Server.MapPath("~").Trim
 
-        f = Left(f, InStrRev(f, "\", Len(f) - 1))
+        f = Left(f, InStrRev(f, Path.DirectorySeparatorChar, Len(f) - 1))
 
         ' to where
         Dim tf As String

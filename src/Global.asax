@@ -1,0 +1,1 @@
+<%@ Application Inherits="zipit11.Global" %>

@@ -87,10 +87,24 @@ Public Class _default
             End If
 
             Try
-                z.CreateZip(tf, f + dirs(i), True, "")
-                zippedfiles.InnerHtml = "Done."
+                If Not Path.GetFullPath(f + dirs(i)).StartsWith(Path.GetFullPath(f), StringComparison.OrdinalIgnoreCase) Then Throw New Exception("Invalid folder name.")
+                ' zip the folder, then add its entries to the archive
+                Using ms As New MemoryStream
+                    z.CreateZip(ms, f + dirs(i), True, "", "", True)
+                    Using part As New Compression.ZipArchive(ms), all As New Compression.ZipArchive(File.Open(tf, FileMode.OpenOrCreate), Compression.ZipArchiveMode.Update)
+                        For Each e As Compression.ZipArchiveEntry In part.Entries
+                            Dim n As Compression.ZipArchiveEntry = all.CreateEntry(e.FullName)
+                            n.LastWriteTime = e.LastWriteTime
+                            Using s As Stream = e.Open(), t As Stream = n.Open()
+                                s.CopyTo(t)
+                            End Using
+                        Next
+                    End Using
+                End Using
+                If errtext.Length = 0 Then zippedfiles.InnerHtml = "Done."
             Catch ex As Exception
-                zippedfiles.InnerHtml = "Error " + Err.Description
+                errtext.Append("Error " + Err.Description + "<br>")
+                zippedfiles.InnerHtml = errtext.ToString
             End Try
 
         Next

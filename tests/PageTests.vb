@@ -33,25 +33,36 @@ Public Class PageTests
         Directory.CreateDirectory(Path.Combine(data, "empty"))
         File.WriteAllText(Path.Combine(data, "a.txt"), "a")
         File.WriteAllText(Path.Combine(data, "sub", "b.txt"), "b")
+        Dim more = Path.Combine(Root, "ziptest-more")
+        Directory.CreateDirectory(more)
+        File.WriteAllText(Path.Combine(more, "c.txt"), "c")
         Try
-            Assert.Contains(">Done.<", Post("ziptest", "ziptest-data"))
+            Assert.Contains(">Done.<", Post("ziptest", "ziptest-data" + vbCrLf + "ziptest-more"))
             Using z = ZipFile.OpenRead(Archive)
-                Assert.Equal({"a.txt", "empty/", "sub/b.txt"}, z.Entries.Select(Function(e) e.FullName).OrderBy(Function(n) n, StringComparer.Ordinal))
+                Assert.Equal({"a.txt", "c.txt", "empty/", "sub/b.txt"}, z.Entries.Select(Function(e) e.FullName).OrderBy(Function(n) n, StringComparer.Ordinal))
             End Using
         Finally
             Directory.Delete(data, True)
+            Directory.Delete(more, True)
             File.Delete(Archive)
         End Try
     End Sub
 
     <Fact>
-    Sub RefusesAnArchiveOutsideTheFolder()
+    Sub RefusesAnArchiveOrFolderOutsideTheFolder()
         Dim outside = Path.Combine(Path.GetDirectoryName(Root), "ziptest.zip")
+        Dim data = Path.Combine(Path.GetDirectoryName(Root), "ziptest-outside")
+        Directory.CreateDirectory(data)
+        File.WriteAllText(Path.Combine(data, "a.txt"), "a")
         Try
             Assert.Contains(">Error Invalid archive name.<", Post("../ziptest", "src"))
             Assert.False(File.Exists(outside))
+            Assert.Contains(">Error Invalid folder name.<br><", Post("ziptest", "..\ziptest-outside"))
+            Assert.False(File.Exists(Archive))
         Finally
             File.Delete(outside)
+            Directory.Delete(data, True)
+            File.Delete(Archive)
         End Try
     End Sub
 

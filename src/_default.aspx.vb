@@ -41,9 +41,9 @@ Public Class _default
 
     Sub ZipIt()
 
-        Dim i As Integer, d As String
+        Dim i As Integer
         Dim errtext As New System.Text.StringBuilder("")
-        Dim fn As String, dirs As String()
+        Dim dirs As String()
 
         ' from where
         Dim f As String = Server.MapPath("~").Trim
